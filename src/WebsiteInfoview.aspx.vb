@@ -20,6 +20,7 @@ Public Class WebsiteInfoview
         ew_Header(False)
         ' Page_Main loads the record given by WebsiteInfoID or leaves for the list page.
         WebsiteInfo_view.Page_Main()
+        If WebsiteInfo.Export = "pdf" Then WebsiteInfo_view.ExportPDF("")
     End Sub
 
     Protected Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs)

@@ -1,0 +1,44 @@
+'
+' Builds the Win32 resource file that App.dll carries for its precompiled pages (ASP/*.vb): their
+' static markup is read from resource 101 as UTF-8 text at fixed offsets. The source is a text
+' file where each block starts with a line "@@ <page> <offset> <size>"; a block is padded with
+' spaces to its size.
+' Usage: PageLiterals <source.txt> <output.res>
+'
+Module Program
+    Function Main(ByVal args() As String) As Integer
+        Dim blob(20491) As Byte
+        For i As Integer = 0 To blob.Length - 1
+            blob(i) = 32
+        Next
+        Dim lines() As String = File.ReadAllLines(args(0))
+        Dim start As Integer = 0
+        While start < lines.Length
+            Dim head() As String = lines(start).Split(" "c)
+            Dim stop_ As Integer = start + 1
+            While stop_ < lines.Length AndAlso Not lines(stop_).StartsWith("@@ ")
+                stop_ += 1
+            End While
+            If head(0) = "@@" Then
+                Dim offset As Integer = CInt(head(2)), size As Integer = CInt(head(3))
+                Dim bytes() As Byte = Text.Encoding.UTF8.GetBytes(String.Join(vbCrLf, lines, start + 1, stop_ - start - 1))
+                If bytes.Length > size Then
+                    Console.Error.WriteLine(args(0) & ": block """ & lines(start) & """ is " & bytes.Length & " bytes")
+                    Return 1
+                End If
+                If offset + size > blob.Length Then ReDim Preserve blob(offset + size - 1)
+                Array.Copy(bytes, 0, blob, offset, bytes.Length)
+            End If
+            start = stop_
+        End While
+        Using w As New BinaryWriter(File.Create(args(1)))
+            ' Empty first entry, then resource type 0xEBB, name 101, memory flags 0x30, language 0
+            w.Write(0) : w.Write(32) : w.Write(&HFFFF) : w.Write(&HFFFF) : w.Write(New Byte(15) {})
+            w.Write(blob.Length) : w.Write(32) : w.Write(&HEBBFFFF) : w.Write(&H65FFFF)
+            w.Write(0) : w.Write(CShort(&H30)) : w.Write(CShort(0)) : w.Write(0) : w.Write(0)
+            w.Write(blob)
+            w.Write(New Byte((4 - blob.Length Mod 4) Mod 4 - 1) {})
+        End Using
+        Return 0
+    End Function
+End Module

@@ -1,0 +1,813 @@
+'
+' Base class of every page: request-scoped objects, the ew_* helpers and the classes that the
+' page objects and table objects are built on.
+'
+Partial Public Class AspNetMaker9_Travel_System_Centralized
+    Inherits System.Web.UI.Page
+    Implements System.Web.SessionState.IRequiresSessionState ' every page keeps its state in the session
+
+    Public Const EW_PROJECT_NAME As String = "Travel_System_Centralized"
+    Public Const EW_CLIENT_VALIDATE As Boolean = True
+
+    ' Upload folder, relative to the site root (setting UploadDestPath)
+    Public Shared ReadOnly Property EW_UPLOAD_DEST_PATH() As String
+        Get
+            Return System.Configuration.ConfigurationManager.AppSettings("UploadDestPath")
+        End Get
+    End Property
+
+    ' Table objects of the page 
+    Public Property Users As cUsers
+    Public Property WebsiteInfo As cWebsiteInfo
+
+    ' Per-request objects live in HttpContext.Current.Items, requests run in parallel
+    Private Shared Function RequestItem(ByVal name As String) As Object
+        Return HttpContext.Current.Items("EW_" & name)
+    End Function
+
+    Private Shared Sub SetRequestItem(ByVal name As String, ByVal value As Object)
+        HttpContext.Current.Items("EW_" & name) = value
+    End Sub
+
+    Public Shared Property Language() As cLanguage
+        Get
+            Return CType(RequestItem("Language"), cLanguage)
+        End Get
+        Set(ByVal value As cLanguage)
+            SetRequestItem("Language", value)
+        End Set
+    End Property
+
+    Public Shared Property Security() As cAdvancedSecurity
+        Get
+            Return CType(RequestItem("Security"), cAdvancedSecurity)
+        End Get
+        Set(ByVal value As cAdvancedSecurity)
+            SetRequestItem("Security", value)
+        End Set
+    End Property
+
+    Public Shared Property Conn() As cConnection
+        Get
+            Return CType(RequestItem("Conn"), cConnection)
+        End Get
+        Set(ByVal value As cConnection)
+            SetRequestItem("Conn", value)
+        End Set
+    End Property
+
+    Public Shared Property ObjForm() As cFormObj
+        Get
+            Return CType(RequestItem("ObjForm"), cFormObj)
+        End Get
+        Set(ByVal value As cFormObj)
+            SetRequestItem("ObjForm", value)
+        End Set
+    End Property
+
+    Public Shared Property CurrentPage() As AspNetMakerPage
+        Get
+            Return CType(RequestItem("CurrentPage"), AspNetMakerPage)
+        End Get
+        Set(ByVal value As AspNetMakerPage)
+            SetRequestItem("CurrentPage", value)
+        End Set
+    End Property
+
+    Public Shared Property CurrentTable() As cTable
+        Get
+            Return CType(RequestItem("CurrentTable"), cTable)
+        End Get
+        Set(ByVal value As cTable)
+            SetRequestItem("CurrentTable", value)
+        End Set
+    End Property
+
+    Public Shared Property gsFormError() As String
+        Get
+            Return Convert.ToString(RequestItem("gsFormError"))
+        End Get
+        Set(ByVal value As String)
+            SetRequestItem("gsFormError", value)
+        End Set
+    End Property
+
+    Public Shared Property gsExport() As String
+        Get
+            Return Convert.ToString(RequestItem("gsExport"))
+        End Get
+        Set(ByVal value As String)
+            SetRequestItem("gsExport", value)
+        End Set
+    End Property
+
+    Public Shared Property gsExportFile() As String
+        Get
+            Return Convert.ToString(RequestItem("gsExportFile"))
+        End Get
+        Set(ByVal value As String)
+            SetRequestItem("gsExportFile", value)
+        End Set
+    End Property
+
+    ' User ID of the signed-in user
+    Public Shared Function CurrentUserID() As Object
+        Return ew_Session(EW_PROJECT_NAME & "_Status_UserID")
+    End Function
+
+    '
+    ' Helpers
+    '
+    Public Shared Property ew_Session(ByVal name As String) As Object
+        Get
+            Return HttpContext.Current.Session(name)
+        End Get
+        Set(ByVal value As Object)
+            HttpContext.Current.Session(name) = value
+        End Set
+    End Property
+
+    Public Shared Function ew_Get(ByVal name As String) As String
+        Return Convert.ToString(HttpContext.Current.Request.QueryString(name))
+    End Function
+
+    Public Shared Function ew_Post(ByVal name As String) As String
+        Return Convert.ToString(HttpContext.Current.Request.Form(name))
+    End Function
+
+    Public Shared Function ew_Empty(ByVal value As Object) As Boolean
+        Return value Is Nothing OrElse IsDBNull(value) OrElse Convert.ToString(value) = ""
+    End Function
+
+    Public Shared Function ew_NotEmpty(ByVal value As Object) As Boolean
+        Return Not ew_Empty(value)
+    End Function
+
+    Public Shared Sub ew_Write(ByVal value As Object)
+        HttpContext.Current.Response.Write(value)
+    End Sub
+
+    Public Shared Sub ew_End()
+        HttpContext.Current.Response.End()
+    End Sub
+
+    ' Append a message, one per line
+    Public Shared Sub ew_AddMessage(ByRef msg As String, ByVal msgtoadd As String)
+        If ew_Empty(msgtoadd) Then Return
+        If ew_NotEmpty(msg) Then msg &= "<br />"
+        msg &= msgtoadd
+    End Sub
+
+    Public Shared Function ew_HtmlEncode(ByVal value As Object) As String
+        Return HttpUtility.HtmlEncode(Convert.ToString(value))
+    End Function
+
+    ' Caption of a submit button
+    Public Shared Function ew_BtnCaption(ByVal caption As String) As String
+        Return ew_HtmlEncode(caption)
+    End Function
+
+    Public Shared Function ew_UrlEncode(ByVal value As Object) As String
+        Return HttpUtility.UrlEncode(Convert.ToString(value))
+    End Function
+
+    ' Encode a value for a JavaScript string in double quotes
+    Public Shared Function ew_JsEncode2(ByVal value As Object) As String
+        Return Convert.ToString(value).Replace("\", "\\").Replace("""", "\""").Replace(vbCr, "\r").Replace(vbLf, "\n")
+    End Function
+
+    Public Shared Function ew_AdjustSql(ByVal value As Object) As String
+        Return Convert.ToString(value).Trim().Replace("'", "''")
+    End Function
+
+    Public Shared Function ew_ConvertToInt(ByVal value As Object) As Integer
+        Try
+            Return Convert.ToInt32(value)
+        Catch
+            Return 0
+        End Try
+    End Function
+
+    ' Format 11: date and time, "yyyy/MM/dd HH:mm:ss"
+    Public Shared Function ew_FormatDateTime(ByVal value As Object, ByVal namedFormat As Integer) As String
+        If ew_Empty(value) OrElse Not IsDate(value) Then Return Convert.ToString(value)
+        Dim dt As DateTime = Convert.ToDateTime(value)
+        Select Case namedFormat
+            Case 11
+                Return dt.ToString("yyyy/MM/dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)
+            Case Else
+                Return dt.ToString("yyyy/MM/dd", System.Globalization.CultureInfo.InvariantCulture)
+        End Select
+    End Function
+
+    ' Read text written by ew_FormatDateTime back into a date value
+    Public Shared Function ew_UnFormatDateTime(ByVal value As Object, ByVal namedFormat As Integer) As Object
+        Dim dt As DateTime
+        If DateTime.TryParseExact(Convert.ToString(value).Trim(), New String() {"yyyy/MM/dd HH:mm:ss", "yyyy/MM/dd"}, System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.None, dt) Then Return dt
+        Return value
+    End Function
+
+    ' Page file name of the current request
+    Public Shared Function ew_CurrentPage() As String
+        Return ew_GetPageName(HttpContext.Current.Request.Path)
+    End Function
+
+    Public Shared Function ew_GetPageName(ByVal url As String) As String
+        If ew_Empty(url) Then Return ""
+        If url.Contains("?") Then url = url.Substring(0, url.IndexOf("?"c))
+        Return url.Substring(url.LastIndexOf("/"c) + 1)
+    End Function
+
+    ' Current URL with query string
+    Public Shared Function ew_CurrentUrl() As String
+        Return HttpContext.Current.Request.RawUrl
+    End Function
+
+    ' Full URL of a site-relative or page-relative URL
+    Public Shared Function ew_ConvertFullUrl(ByVal url As String) As String
+        If ew_Empty(url) OrElse url.Contains("://") Then Return url
+        Return New Uri(HttpContext.Current.Request.Url, url).AbsoluteUri
+    End Function
+
+    ' Upload folder, as a URL relative to the pages or as a physical path
+    Public Shared Function ew_UploadPathEx(ByVal physical As Boolean, ByVal path As String) As String
+        Dim sPath As String = VirtualPathUtility.AppendTrailingSlash("~/" & path.Replace("\", "/").TrimStart("/"c))
+        If physical Then Return HttpContext.Current.Server.MapPath(sPath)
+        Return VirtualPathUtility.ToAbsolute(sPath)
+    End Function
+
+    ' Record key as JSON for an HTML attribute
+    Public Shared Function ew_ArrayToJsonAttr(ByVal ht As Hashtable) As String
+        Dim parts As New List(Of String)
+        For Each key As Object In ht.Keys
+            parts.Add("'" & ew_JsEncode2(key).Replace("'", "\'") & "':'" & ew_JsEncode2(ht(key)).Replace("'", "\'") & "'")
+        Next
+        Return ew_HtmlEncode("{" & String.Join(",", parts) & "}")
+    End Function
+
+    ' Temporary images are only made by the PDF export, which is not part of this site
+    Public Shared Sub ew_DeleteTmpImages()
+    End Sub
+
+    ' Response headers: no caching, charset and, for an export, the file to download
+    Public Shared Sub ew_Header(ByVal cache As Boolean, Optional ByVal charset As String = "utf-8")
+        Dim Response As HttpResponse = HttpContext.Current.Response
+        If Not cache Then
+            Response.Cache.SetCacheability(HttpCacheability.NoCache)
+            Response.Cache.SetNoStore()
+        End If
+        Response.Charset = charset
+        Select Case gsExport
+            Case "excel"
+                Response.ContentType = "application/vnd.ms-excel"
+                Response.AddHeader("Content-Disposition", "attachment; filename=" & gsExportFile & ".xls")
+            Case "word"
+                Response.ContentType = "application/vnd.ms-word"
+                Response.AddHeader("Content-Disposition", "attachment; filename=" & gsExportFile & ".doc")
+            Case "html"
+                Response.ContentType = "text/html"
+                Response.AddHeader("Content-Disposition", "attachment; filename=" & gsExportFile & ".html")
+        End Select
+    End Sub
+
+    '
+    ' Base of the page objects
+    '
+    Public Class AspNetMakerPage
+        Protected m_ParentPage As AspNetMaker9_Travel_System_Centralized
+        Protected m_Page As AspNetMakerPage
+        Protected m_PageID As String
+        Protected m_PageObjName As String
+        Protected m_PageObjTypeName As String
+        Protected m_TableName As String
+        Protected m_Table As cTable
+
+        Public ReadOnly Property ParentPage() As AspNetMaker9_Travel_System_Centralized
+            Get
+                Return m_ParentPage
+            End Get
+        End Property
+
+        Public ReadOnly Property PageID() As String
+            Get
+                Return m_PageID
+            End Get
+        End Property
+
+        Public ReadOnly Property PageObjName() As String
+            Get
+                Return m_PageObjName
+            End Get
+        End Property
+
+        Public ReadOnly Property TableName() As String
+            Get
+                Return m_TableName
+            End Get
+        End Property
+    End Class
+
+    '
+    ' Attributes of a row, cell, link or input, written as HTML
+    '
+    Public Shared Function ew_AttributesToHtml(ByVal attrs As OrderedDictionary, ByVal customAttrs As String) As String
+        Dim sAtt As String = ""
+        For Each de As DictionaryEntry In attrs
+            If ew_NotEmpty(de.Value) Then sAtt &= " " & Convert.ToString(de.Key) & "=""" & ew_HtmlEncode(de.Value) & """"
+        Next
+        If ew_NotEmpty(customAttrs) Then sAtt &= " " & customAttrs
+        Return sAtt
+    End Function
+
+    '
+    ' Table
+    '
+    Public Class cTable
+        Public TableVar As String
+        Public TableName As String
+        Public UseTokenInUrl As Boolean = False
+        Public RowType As Integer ' 1 = view, 2 = add
+        Public CurrentAction As String = ""
+        Public CurrentFilter As String = ""
+        Public Export As String = ""
+        Public TableCustomInnerHtml As String = ""
+        Public RowAttrs As New OrderedDictionary
+        Public Fields As New OrderedDictionary
+        Protected m_Page As AspNetMakerPage
+
+        Public Sub New(ByVal page As AspNetMakerPage, ByVal tblVar As String, ByVal tblName As String)
+            m_Page = page
+            TableVar = tblVar
+            TableName = tblName
+        End Sub
+
+        ' Add a field to the table
+        Protected Function NewField(ByVal fldName As String) As cField
+            Dim fld As New cField(TableVar, fldName)
+            Fields.Add(fldName, fld)
+            Return fld
+        End Function
+
+        Public ReadOnly Property TableCaption() As String
+            Get
+                Return Language.TablePhrase(TableVar, TableVar)
+            End Get
+        End Property
+
+        Public ReadOnly Property RowAttributes() As String
+            Get
+                Return ew_AttributesToHtml(RowAttrs, "")
+            End Get
+        End Property
+
+        Public Sub ResetAttrs()
+            RowAttrs.Clear()
+            For Each fld As cField In Fields.Values
+                fld.ResetAttrs()
+            Next
+        End Sub
+
+        ' Values kept in the session for this table
+        Protected Property TableSession(ByVal name As String) As Object
+            Get
+                Return ew_Session(EW_PROJECT_NAME & "_" & TableVar & "_" & name)
+            End Get
+            Set(ByVal value As Object)
+                ew_Session(EW_PROJECT_NAME & "_" & TableVar & "_" & name) = value
+            End Set
+        End Property
+
+        Public Property StartRecordNumber() As Integer
+            Get
+                Return ew_ConvertToInt(TableSession("start"))
+            End Get
+            Set(ByVal value As Integer)
+                TableSession("start") = value
+            End Set
+        End Property
+
+        Public Property ExportReturnUrl() As String
+            Get
+                Return Convert.ToString(TableSession("exportreturn"))
+            End Get
+            Set(ByVal value As String)
+                TableSession("exportreturn") = value
+            End Set
+        End Property
+
+        Public Sub Dispose()
+        End Sub
+    End Class
+
+    '
+    ' Field
+    '
+    Public Class cField
+        Public TblVar As String
+        Public FldName As String
+        Public Visible As Boolean = True
+        Public [ReadOnly] As Boolean = False
+        Public FldIsDetailKey As Boolean = False
+        Public UploadPath As String = ""
+        Public Upload As cUpload
+        Public CurrentValue As Object
+        Public OldValue As Object
+        Public FormValue As Object
+        Public EditValue As Object
+        Public ViewValue As Object
+        Public HrefValue As Object = ""
+        Public TooltipValue As String = ""
+        Public CustomMsg As String = ""
+        Public ViewCustomAttributes As String = ""
+        Public EditCustomAttributes As String = ""
+        Public LinkCustomAttributes As String = ""
+        Public CellAttrs As New OrderedDictionary
+        Public ViewAttrs As New OrderedDictionary
+        Public EditAttrs As New OrderedDictionary
+        Public LinkAttrs As New OrderedDictionary
+        Private m_DbValue As Object
+
+        Public Sub New(ByVal tblVar As String, ByVal fldName As String)
+            Me.TblVar = tblVar
+            Me.FldName = fldName
+            Upload = New cUpload(tblVar, fldName)
+        End Sub
+
+        ' Caption from the language file, else the field name
+        Public ReadOnly Property FldCaption() As String
+            Get
+                Return Language.FieldPhrase(TblVar, FldName, FldName)
+            End Get
+        End Property
+
+        Public Property DbValue() As Object
+            Get
+                Return m_DbValue
+            End Get
+            Set(ByVal value As Object)
+                m_DbValue = value
+                CurrentValue = value
+            End Set
+        End Property
+
+        Private m_QueryStringValue As String
+
+        Public Property QueryStringValue() As String
+            Get
+                Return m_QueryStringValue
+            End Get
+            Set(ByVal value As String)
+                m_QueryStringValue = value
+                CurrentValue = value
+            End Set
+        End Property
+
+        Public ReadOnly Property CellAttributes() As String
+            Get
+                Return ew_AttributesToHtml(CellAttrs, "")
+            End Get
+        End Property
+
+        Public ReadOnly Property ViewAttributes() As String
+            Get
+                Return ew_AttributesToHtml(ViewAttrs, ViewCustomAttributes)
+            End Get
+        End Property
+
+        Public ReadOnly Property EditAttributes() As String
+            Get
+                Return ew_AttributesToHtml(EditAttrs, EditCustomAttributes)
+            End Get
+        End Property
+
+        ' Link attributes, empty when the field has no link
+        Public ReadOnly Property LinkAttributes() As String
+            Get
+                If ew_Empty(HrefValue) Then Return ""
+                Return " href=""" & ew_HtmlEncode(HrefValue) & """" & ew_AttributesToHtml(LinkAttrs, LinkCustomAttributes)
+            End Get
+        End Property
+
+        Public Sub ResetAttrs()
+            CellAttrs.Clear()
+            ViewAttrs.Clear()
+            EditAttrs.Clear()
+            LinkAttrs.Clear()
+            ViewCustomAttributes = ""
+            EditCustomAttributes = ""
+            LinkCustomAttributes = ""
+        End Sub
+    End Class
+
+    '
+    ' Upload field value
+    '
+    Public Class cUpload
+        Public TblVar As String
+        Public FldVar As String
+        Public DbValue As Object = DBNull.Value
+
+        Public Sub New(ByVal tblVar As String, ByVal fldVar As String)
+            Me.TblVar = tblVar
+            Me.FldVar = fldVar
+        End Sub
+    End Class
+
+    '
+    ' Connection: the main connection does the writes and transactions, temp readers run on
+    ' their own connection
+    '
+    Public Class cConnection
+        Implements IDisposable
+
+        Private m_Conn As SqlConnection
+        Private m_TempConn As SqlConnection
+        Private m_TempReader As SqlDataReader
+
+        Public Shared ReadOnly Property ConnectionString() As String
+            Get
+                Return System.Configuration.ConfigurationManager.ConnectionStrings(EW_PROJECT_NAME).ConnectionString
+            End Get
+        End Property
+
+        ' Reader over a query, on the temp connection; params bind @names
+        Public Function GetTempDataReader(ByVal sql As String, ByVal ParamArray params() As SqlParameter) As SqlDataReader
+            CloseTempDataReader()
+            m_TempConn = New SqlConnection(ConnectionString)
+            m_TempConn.Open()
+            Dim cmd As New SqlCommand(sql, m_TempConn)
+            cmd.Parameters.AddRange(params)
+            m_TempReader = cmd.ExecuteReader()
+            Return m_TempReader
+        End Function
+
+        Public Sub CloseTempDataReader()
+            If m_TempReader IsNot Nothing Then m_TempReader.Close()
+            If m_TempConn IsNot Nothing Then m_TempConn.Close()
+            m_TempReader = Nothing
+            m_TempConn = Nothing
+        End Sub
+
+        ' Current row of a reader as column name / value pairs
+        Public Function GetRow(ByVal dr As SqlDataReader) As OrderedDictionary
+            If dr Is Nothing Then Return Nothing
+            Dim row As New OrderedDictionary(StringComparer.OrdinalIgnoreCase)
+            For i As Integer = 0 To dr.FieldCount - 1
+                row(dr.GetName(i)) = dr.GetValue(i)
+            Next
+            Return row
+        End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            CloseTempDataReader()
+            If m_Conn IsNot Nothing Then m_Conn.Close()
+            m_Conn = Nothing
+        End Sub
+    End Class
+
+    '
+    ' Language phrases, table and field captions from lang/english.xml
+    '
+    Public Class cLanguage
+        Private Shared m_Doc As System.Xml.XmlDocument
+        Private Shared ReadOnly m_Lock As New Object
+
+        Public Sub New(ByVal page As AspNetMakerPage)
+            SyncLock m_Lock
+                If m_Doc Is Nothing Then
+                    Dim doc As New System.Xml.XmlDocument
+                    doc.Load(HttpContext.Current.Server.MapPath("~/lang/english.xml"))
+                    m_Doc = doc
+                End If
+            End SyncLock
+        End Sub
+
+        Private Function Lookup(ByVal xpath As String, ByVal def As String) As String
+            Dim node As System.Xml.XmlNode = m_Doc.SelectSingleNode(xpath)
+            If node Is Nothing Then Return def
+            Return node.Attributes("value").Value
+        End Function
+
+        Public Function Phrase(ByVal id As String) As String
+            Return Lookup("/ew-language/global/phrase[@id='" & id & "']", "")
+        End Function
+
+        Public Function TablePhrase(ByVal tblVar As String, ByVal def As String) As String
+            Return Lookup("/ew-language/project/table[@id='" & tblVar & "']/phrase[@id='TblCaption']", def)
+        End Function
+
+        Public Function FieldPhrase(ByVal tblVar As String, ByVal fldVar As String, ByVal def As String) As String
+            Return Lookup("/ew-language/project/table[@id='" & tblVar & "']/field[@id='" & fldVar & "']/phrase[@id='FldCaption']", def)
+        End Function
+
+        ' Client phrases for ewLanguage.Phrase
+        Public Function PhrasesToJson() As String
+            Dim parts As New List(Of String)
+            For Each node As System.Xml.XmlNode In m_Doc.SelectNodes("/ew-language/global/phrase[@client='1']")
+                parts.Add("""" & ew_JsEncode2(node.Attributes("id").Value) & """:""" & ew_JsEncode2(node.Attributes("value").Value) & """")
+            Next
+            Return "{" & String.Join(",", parts) & "}"
+        End Function
+    End Class
+
+    '
+    ' Advanced security: sign-in kept in the session, "remember me" cookie. This part of the
+    ' program holds no user levels: a signed-in user may do everything on every table.
+    '
+    Public Class cAdvancedSecurity
+        Private Const STATUS As String = EW_PROJECT_NAME & "_Status"
+        Private Const COOKIE As String = EW_PROJECT_NAME
+        Private m_Page As AspNetMakerPage
+        Private m_Permitted As Boolean
+
+        Public Sub New(ByVal page As AspNetMakerPage)
+            m_Page = page
+        End Sub
+
+        Public Function IsLoggedIn() As Boolean
+            Return Convert.ToString(ew_Session(STATUS)) = "login"
+        End Function
+
+        Public ReadOnly Property CurrentUserName() As String
+            Get
+                Return Convert.ToString(ew_Session(STATUS & "_UserName"))
+            End Get
+        End Property
+
+        ' Check a user name and password against Users. A cookie checksum stands for the password
+        ' when autologin is set.
+        Public Function ValidateUser(ByVal usr As String, ByVal pwd As String, ByVal autologin As Boolean) As Boolean
+            If ew_Empty(usr) OrElse ew_Empty(pwd) Then Return False
+            Dim bValid As Boolean = False
+            Try
+                Dim dr As SqlDataReader = Conn.GetTempDataReader("SELECT [UserID], [UserName], [Password] FROM [dbo].[Users] WHERE [UserName] = @UserName", New SqlParameter("@UserName", usr))
+                If dr.Read() Then
+                    Dim sPwd As String = Convert.ToString(dr("Password"))
+                    If autologin Then
+                        bValid = (pwd = PasswordChecksum(sPwd))
+                    Else
+                        bValid = (pwd = sPwd)
+                    End If
+                    If bValid Then
+                        ew_Session(STATUS) = "login"
+                        ew_Session(STATUS & "_UserName") = Convert.ToString(dr("UserName"))
+                        ew_Session(STATUS & "_UserID") = dr("UserID")
+                        ew_Session(STATUS & "_Checksum") = PasswordChecksum(sPwd)
+                    End If
+                End If
+            Finally
+                Conn.CloseTempDataReader()
+            End Try
+            Return bValid
+        End Function
+
+        ' Hash of the stored password; the cookie never holds the password itself
+        Public Shared Function PasswordChecksum(ByVal pwd As String) As String
+            Using sha As System.Security.Cryptography.SHA256 = System.Security.Cryptography.SHA256.Create()
+                Return BitConverter.ToString(sha.ComputeHash(System.Text.Encoding.UTF8.GetBytes(pwd))).Replace("-", "").ToLowerInvariant()
+            End Using
+        End Function
+
+        ' Remember the signed-in user in a cookie, or forget it
+        Public Sub WriteAutoLoginCookie(ByVal remember As Boolean)
+            Dim ck As New HttpCookie(COOKIE)
+            If remember Then
+                ck("UserName") = CurrentUserName
+                ck("Checksum") = Convert.ToString(ew_Session(STATUS & "_Checksum"))
+                ck.Expires = DateTime.Now.AddDays(365)
+            Else
+                ck.Expires = DateTime.Now.AddDays(-1)
+            End If
+            ck.HttpOnly = True
+            HttpContext.Current.Response.Cookies.Add(ck)
+        End Sub
+
+        ' Sign in from the "remember me" cookie
+        Public Sub AutoLogin()
+            Dim ck As HttpCookie = HttpContext.Current.Request.Cookies(COOKIE)
+            If ck Is Nothing Then Return
+            If ew_NotEmpty(ck("UserName")) AndAlso ew_NotEmpty(ck("Checksum")) Then ValidateUser(ck("UserName"), ck("Checksum"), True)
+        End Sub
+
+        Public Sub Logout()
+            ew_Session(STATUS) = ""
+            ew_Session(STATUS & "_UserName") = ""
+            ew_Session(STATUS & "_UserID") = Nothing
+            WriteAutoLoginCookie(False)
+        End Sub
+
+        ' URL to return to after signing in
+        Public Sub SaveLastUrl()
+            ew_Session(STATUS & "_LastUrl") = ew_CurrentUrl()
+        End Sub
+
+        Public ReadOnly Property LastUrl() As String
+            Get
+                Return Convert.ToString(ew_Session(STATUS & "_LastUrl"))
+            End Get
+        End Property
+
+        Public Sub LoadCurrentUserLevel(ByVal table As String)
+            m_Permitted = IsLoggedIn()
+        End Sub
+
+        Public ReadOnly Property CanView() As Boolean
+            Get
+                Return m_Permitted
+            End Get
+        End Property
+
+        Public ReadOnly Property CanEdit() As Boolean
+            Get
+                Return m_Permitted
+            End Get
+        End Property
+
+        Public ReadOnly Property CanAdd() As Boolean
+            Get
+                Return m_Permitted
+            End Get
+        End Property
+
+        Public ReadOnly Property CanDelete() As Boolean
+            Get
+                Return m_Permitted
+            End Get
+        End Property
+
+        ' The user ID is kept in the session at sign-in
+        Public Sub LoadUserID()
+        End Sub
+
+        ' TablePermission Loading event
+        Public Sub TablePermission_Loading()
+        End Sub
+
+        ' TablePermission Loaded event
+        Public Sub TablePermission_Loaded()
+        End Sub
+
+        ' UserID Loading event
+        Public Sub UserID_Loading()
+        End Sub
+
+        ' UserID Loaded event
+        Public Sub UserID_Loaded()
+        End Sub
+    End Class
+
+    '
+    ' Posted form values
+    '
+    Public Class cFormObj
+        Public Index As Integer = -1
+
+        Public Function GetValue(ByVal name As String) As String
+            Return ew_Post(name)
+        End Function
+
+        Public Function HasValue(ByVal name As String) As Boolean
+            Return HttpContext.Current.Request.Form(name) IsNot Nothing
+        End Function
+    End Class
+
+    '
+    ' List options (export links)
+    '
+    Public Class cListOption
+        Public Name As String
+        Public Body As String = ""
+        Public Visible As Boolean = True
+
+        Public Sub New(ByVal name As String)
+            Me.Name = name
+        End Sub
+    End Class
+
+    Public Class cListOptions
+        Public Items As New List(Of cListOption)
+        Public Tag As String = "td"
+        Public Separator As String = ""
+
+        Public Function Add(ByVal name As String) As cListOption
+            Dim item As New cListOption(name)
+            Items.Add(item)
+            Return item
+        End Function
+
+        Public Sub HideAllOptions()
+            For Each item As cListOption In Items
+                item.Visible = False
+            Next
+        End Sub
+
+        ' Write the visible options
+        Public Sub Render(ByVal part As String)
+            Dim parts As New List(Of String)
+            For Each item As cListOption In Items
+                If item.Visible Then parts.Add("<" & Tag & " class=""ewListOption" & item.Name & """>" & item.Body & "</" & Tag & ">")
+            Next
+            ew_Write(String.Join(Separator, parts))
+        End Sub
+    End Class
+End Class

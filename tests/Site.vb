@@ -1,0 +1,39 @@
+'
+' The running site (started by ./test) and its database file
+'
+Public Module Site
+    Public ReadOnly BaseUrl As String = Environment.GetEnvironmentVariable("SITE_URL") & "/Admin/"
+    Public ReadOnly DbFile As String = Environment.GetEnvironmentVariable("DB_FILE")
+
+    ' A browser-like client: cookies kept, redirects left to the test
+    Public Function NewClient(Optional ByVal cookies As CookieContainer = Nothing) As HttpClient
+        Dim handler As New HttpClientHandler With {.CookieContainer = If(cookies, New CookieContainer()), .AllowAutoRedirect = False}
+        Return New HttpClient(handler) With {.BaseAddress = New Uri(BaseUrl)}
+    End Function
+
+    Public Function GetPage(ByVal client As HttpClient, ByVal url As String) As HttpResponseMessage
+        Return client.GetAsync(url).Result
+    End Function
+
+    Public Function Text(ByVal response As HttpResponseMessage) As String
+        Return response.Content.ReadAsStringAsync().Result
+    End Function
+
+    Public Function PostForm(ByVal client As HttpClient, ByVal url As String, ByVal ParamArray fields() As String) As HttpResponseMessage
+        Dim pairs As New List(Of KeyValuePair(Of String, String))
+        For i As Integer = 0 To fields.Length - 1 Step 2
+            pairs.Add(New KeyValuePair(Of String, String)(fields(i), fields(i + 1)))
+        Next
+        Return client.PostAsync(url, New FormUrlEncodedContent(pairs)).Result
+    End Function
+
+    Public Function SignIn(ByVal client As HttpClient, Optional ByVal password As String = "travel", Optional ByVal remember As Boolean = False) As HttpResponseMessage
+        Return PostForm(client, "login.aspx", "username", "admin", "password", password, "rememberme", If(remember, "1", ""))
+    End Function
+
+    ' Redirect target of a response, as a path of the site
+    Public Function Target(ByVal response As HttpResponseMessage) As String
+        Assert.Equal(HttpStatusCode.Found, response.StatusCode)
+        Return New Uri(New Uri(BaseUrl), response.Headers.Location).PathAndQuery
+    End Function
+End Module
