@@ -19,6 +19,7 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
     ' Table objects of the page 
     Public Property Users As cUsers
     Public Property WebsiteInfo As cWebsiteInfo
+    Public Property CompanyBranch As cCompanyBranch
 
     ' Per-request objects live in HttpContext.Current.Items, requests run in parallel
     Private Shared Function RequestItem(ByVal name As String) As Object
@@ -178,6 +179,13 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
 
     Public Shared Function ew_AdjustSql(ByVal value As Object) As String
         Return Convert.ToString(value).Trim().Replace("'", "''")
+    End Function
+
+    Public Shared Function ew_ConvertToBool(ByVal value As Object) As Boolean
+        If ew_Empty(value) Then Return False
+        If TypeOf value Is Boolean Then Return CBool(value)
+        Dim s As String = Convert.ToString(value).ToLowerInvariant()
+        Return s = "1" OrElse s = "true" OrElse s = "y" OrElse s = "yes"
     End Function
 
     Public Shared Function ew_ConvertToInt(ByVal value As Object) As Integer
@@ -386,6 +394,17 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
             End Set
         End Property
 
+        ' URL to go back to, the list page unless another page set it
+        Public Property ReturnUrl() As String
+            Get
+                If ew_NotEmpty(TableSession("return")) Then Return Convert.ToString(TableSession("return"))
+                Return TableVar & "list.aspx"
+            End Get
+            Set(ByVal value As String)
+                TableSession("return") = value
+            End Set
+        End Property
+
         Public Property ExportReturnUrl() As String
             Get
                 Return Convert.ToString(TableSession("exportreturn"))
@@ -436,7 +455,22 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
         ' Caption from the language file, else the field name
         Public ReadOnly Property FldCaption() As String
             Get
-                Return Language.FieldPhrase(TblVar, FldName, FldName)
+                Return Language.FieldPhrase(TblVar, FldName, "FldCaption", FldName)
+            End Get
+        End Property
+
+        ' Caption of option i of a flag (1 = set, 2 = not set), empty when the file has none
+        Public ReadOnly Property FldTagCaption(ByVal i As Integer) As String
+            Get
+                Return Language.FieldPhrase(TblVar, FldName, "FldTagCaption" & i, "")
+            End Get
+        End Property
+
+        ' View value in a list, a blank cell when empty
+        Public ReadOnly Property ListViewValue() As Object
+            Get
+                If ew_Empty(ViewValue) Then Return "&nbsp;"
+                Return ViewValue
             End Get
         End Property
 
@@ -521,6 +555,7 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
         Implements IDisposable
 
         Private m_Conn As SqlConnection
+        Private m_Trans As SqlTransaction
         Private m_TempConn As SqlConnection
         Private m_TempReader As SqlDataReader
 
@@ -558,8 +593,49 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
             Return row
         End Function
 
+        ' Command on the main connection, in the current transaction
+        Private Function NewCommand(ByVal sql As String, ByVal params() As SqlParameter) As SqlCommand
+            If m_Conn Is Nothing Then
+                m_Conn = New SqlConnection(ConnectionString)
+                m_Conn.Open()
+            End If
+            Dim cmd As New SqlCommand(sql, m_Conn, m_Trans)
+            cmd.Parameters.AddRange(params)
+            Return cmd
+        End Function
+
+        ' Reader on the main connection, left open while temp readers run
+        Public Function GetDataReader(ByVal sql As String, ByVal ParamArray params() As SqlParameter) As SqlDataReader
+            Return NewCommand(sql, params).ExecuteReader()
+        End Function
+
+        Public Function ExecuteScalar(ByVal sql As String, ByVal ParamArray params() As SqlParameter) As Object
+            Return NewCommand(sql, params).ExecuteScalar()
+        End Function
+
+        ' Run a statement, return the number of rows affected
+        Public Function Execute(ByVal sql As String, ByVal ParamArray params() As SqlParameter) As Integer
+            Return NewCommand(sql, params).ExecuteNonQuery()
+        End Function
+
+        Public Sub BeginTrans()
+            NewCommand("", New SqlParameter() {}).Dispose()
+            m_Trans = m_Conn.BeginTransaction()
+        End Sub
+
+        Public Sub CommitTrans()
+            m_Trans.Commit()
+            m_Trans = Nothing
+        End Sub
+
+        Public Sub RollbackTrans()
+            m_Trans.Rollback()
+            m_Trans = Nothing
+        End Sub
+
         Public Sub Dispose() Implements IDisposable.Dispose
             CloseTempDataReader()
+            If m_Trans IsNot Nothing Then RollbackTrans()
             If m_Conn IsNot Nothing Then m_Conn.Close()
             m_Conn = Nothing
         End Sub
@@ -596,8 +672,8 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
             Return Lookup("/ew-language/project/table[@id='" & tblVar & "']/phrase[@id='TblCaption']", def)
         End Function
 
-        Public Function FieldPhrase(ByVal tblVar As String, ByVal fldVar As String, ByVal def As String) As String
-            Return Lookup("/ew-language/project/table[@id='" & tblVar & "']/field[@id='" & fldVar & "']/phrase[@id='FldCaption']", def)
+        Public Function FieldPhrase(ByVal tblVar As String, ByVal fldVar As String, ByVal id As String, ByVal def As String) As String
+            Return Lookup("/ew-language/project/table[@id='" & tblVar & "']/field[@id='" & fldVar & "']/phrase[@id='" & id & "']", def)
         End Function
 
         ' Client phrases for ewLanguage.Phrase

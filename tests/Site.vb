@@ -31,6 +31,23 @@ Public Module Site
         Return PostForm(client, "login.aspx", "username", "admin", "password", password, "rememberme", If(remember, "1", ""))
     End Function
 
+    ' Run SQL straight on the database file, return the first value
+    Public Function Db(ByVal sql As String) As Object
+        Using conn As New Microsoft.Data.Sqlite.SqliteConnection("Data Source=" & DbFile)
+            conn.Open()
+            Using cmd As Microsoft.Data.Sqlite.SqliteCommand = conn.CreateCommand()
+                cmd.CommandText = sql
+                Return cmd.ExecuteScalar()
+            End Using
+        End Using
+    End Function
+
+    Public Function SignedInClient() As HttpClient
+        Dim client As HttpClient = NewClient()
+        SignIn(client)
+        Return client
+    End Function
+
     ' Redirect target of a response, as a path of the site
     Public Function Target(ByVal response As HttpResponseMessage) As String
         Assert.Equal(HttpStatusCode.Found, response.StatusCode)
