@@ -20,6 +20,13 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
     Public Property Users As cUsers
     Public Property WebsiteInfo As cWebsiteInfo
     Public Property CompanyBranch As cCompanyBranch
+    Public Property CompanyAwardsDictionary As cCompanyAwardsDictionary
+
+    ' Work variables of the markup that renders selection lists
+    Public emptywrk As Boolean
+    Public selwrk As String
+    Public alwrk As ArrayList
+    Public odwrk As OrderedDictionary
 
     ' Per-request objects live in HttpContext.Current.Items, requests run in parallel
     Private Shared Function RequestItem(ByVal name As String) As Object
@@ -179,6 +186,15 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
 
     Public Shared Function ew_AdjustSql(ByVal value As Object) As String
         Return Convert.ToString(value).Trim().Replace("'", "''")
+    End Function
+
+    Public Shared Function ew_IsArrayList(ByVal value As Object) As Boolean
+        Return TypeOf value Is ArrayList
+    End Function
+
+    ' Values compared as text
+    Public Shared Function ew_SameStr(ByVal v1 As Object, ByVal v2 As Object) As Boolean
+        Return Convert.ToString(v1).Trim() = Convert.ToString(v2).Trim()
     End Function
 
     Public Shared Function ew_ConvertToBool(ByVal value As Object) As Boolean
@@ -405,6 +421,36 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
             End Set
         End Property
 
+        ' Master table of a detail table
+        Public Property CurrentMasterTable() As String
+            Get
+                Return Convert.ToString(TableSession("MasterTable"))
+            End Get
+            Set(ByVal value As String)
+                TableSession("MasterTable") = value
+            End Set
+        End Property
+
+        ' Record key kept in the session between requests
+        Public Sub SetKey(ByVal fld As String, ByVal value As Object)
+            TableSession("key_" & fld) = value
+        End Sub
+
+        Public Function GetKey(ByVal fld As String) As Object
+            Return TableSession("key_" & fld)
+        End Function
+
+        ' Insert a row: column name / value pairs, as parameters
+        Public Sub Insert(ByVal rs As OrderedDictionary)
+            Dim names As New List(Of String), values As New List(Of String), params As New List(Of SqlParameter)
+            For Each de As DictionaryEntry In rs
+                names.Add("[" & Convert.ToString(de.Key) & "]")
+                values.Add("@" & Convert.ToString(de.Key))
+                params.Add(New SqlParameter("@" & Convert.ToString(de.Key), If(de.Value, DBNull.Value)))
+            Next
+            Conn.Execute("INSERT INTO [dbo].[" & TableName & "] (" & String.Join(", ", names) & ") VALUES (" & String.Join(", ", values) & ")", params.ToArray())
+        End Sub
+
         Public Property ExportReturnUrl() As String
             Get
                 Return Convert.ToString(TableSession("exportreturn"))
@@ -413,6 +459,8 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
                 TableSession("exportreturn") = value
             End Set
         End Property
+
+        Public EventCancelled As Boolean = False
 
         Public Sub Dispose()
         End Sub
@@ -473,6 +521,24 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
                 Return ViewValue
             End Get
         End Property
+
+        ' Value kept in the session, such as the key of a fixed master record
+        Public Property SessionValue() As Object
+            Get
+                Return ew_Session(EW_PROJECT_NAME & "_" & TblVar & "_" & FldName & "_SessionValue")
+            End Get
+            Set(ByVal value As Object)
+                ew_Session(EW_PROJECT_NAME & "_" & TblVar & "_" & FldName & "_SessionValue") = value
+            End Set
+        End Property
+
+        ' Set the value to store, or the default when it is empty
+        Public Sub SetDbValue(ByVal rs As OrderedDictionary, ByVal value As Object, ByVal def As Object, ByVal skip As Boolean)
+            If skip Then Return
+            If ew_Empty(value) Then value = def
+            m_DbValue = value
+            rs(FldName) = value
+        End Sub
 
         Public Property DbValue() As Object
             Get
@@ -583,9 +649,14 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
             m_TempConn = Nothing
         End Sub
 
-        ' Current row of a reader as column name / value pairs
+        ' Key of the row just inserted on the main connection
+        Public Function GetLastInsertId() As Object
+            Return ExecuteScalar("SELECT SCOPE_IDENTITY()")
+        End Function
+
+        ' Current row of a reader as column name / value pairs, Nothing without a row
         Public Function GetRow(ByVal dr As SqlDataReader) As OrderedDictionary
-            If dr Is Nothing Then Return Nothing
+            If dr Is Nothing OrElse dr.IsClosed OrElse Not dr.HasRows Then Return Nothing
             Dim row As New OrderedDictionary(StringComparer.OrdinalIgnoreCase)
             For i As Integer = 0 To dr.FieldCount - 1
                 row(dr.GetName(i)) = dr.GetValue(i)

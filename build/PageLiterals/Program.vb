@@ -2,7 +2,7 @@
 ' Builds the Win32 resource file that App.dll carries for its precompiled pages (ASP/*.vb): their
 ' static markup is read from resource 101 as UTF-8 text at fixed offsets. The source is a text
 ' file where each block starts with a line "@@ <page> <offset> <size>"; a block is padded with
-' spaces to its size.
+' spaces to its size, and its last line may end in trailing spaces that count.
 ' Usage: PageLiterals <source.txt> <output.res>
 '
 Module Program
@@ -21,11 +21,20 @@ Module Program
             End While
             If head(0) = "@@" Then
                 Dim offset As Integer = CInt(head(2)), size As Integer = CInt(head(3))
-                Dim bytes() As Byte = Text.Encoding.UTF8.GetBytes(String.Join(vbCrLf, lines, start + 1, stop_ - start - 1))
-                If bytes.Length > size Then
-                    Console.Error.WriteLine(args(0) & ": block """ & lines(start) & """ is " & bytes.Length & " bytes")
+                ' The padding goes at the end of the block's first line, so that a block may end
+                ' in the middle of a line that the page goes on writing
+                Dim first() As Byte = Text.Encoding.UTF8.GetBytes(lines(start + 1))
+                Dim rest() As Byte = Text.Encoding.UTF8.GetBytes(vbCrLf & String.Join(vbCrLf, lines, start + 2, stop_ - start - 2))
+                If first.Length + rest.Length > size Then
+                    Console.Error.WriteLine(args(0) & ": block """ & lines(start) & """ is " & (first.Length + rest.Length) & " bytes")
                     Return 1
                 End If
+                Dim bytes(size - 1) As Byte
+                For i As Integer = 0 To size - 1
+                    bytes(i) = 32
+                Next
+                Array.Copy(first, bytes, first.Length)
+                Array.Copy(rest, 0, bytes, size - rest.Length, rest.Length)
                 If offset + size > blob.Length Then ReDim Preserve blob(offset + size - 1)
                 Array.Copy(bytes, 0, blob, offset, bytes.Length)
             End If
