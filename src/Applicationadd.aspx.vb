@@ -11,7 +11,7 @@ Partial Public Class Applicationadd
     '
     ' Page Load
     '
-    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim FormValues As NameValueCollection
         Application_add = New cApplication_add(Me)
         FormValues = New NameValueCollection()
@@ -30,7 +30,7 @@ Partial Public Class Applicationadd
     '
     ' Page Unload
     '
-    Protected Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs)
+    Protected Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Unload
         If Session("EW_FORM_VALUES") IsNot Nothing Then
             CType(Session("EW_FORM_VALUES"), NameValueCollection).Clear()
             Session.Remove("EW_FORM_VALUES")

@@ -286,7 +286,6 @@ Public Class CompanyAwardsDictionaryadd
         Public Sub LoadFormValues()
             If Not CompanyAwardsDictionary.AwardsID.FldIsDetailKey Then
                 CompanyAwardsDictionary.AwardsID.FormValue = ObjForm.GetValue("x_AwardsID")
-                CompanyAwardsDictionary.AwardsID.CurrentValue = CompanyAwardsDictionary.AwardsID.FormValue
             End If
             CompanyAwardsDictionary.LanguageID.FormValue = ObjForm.GetValue("x_LanguageID")
             CompanyAwardsDictionary.Title.FormValue = ObjForm.GetValue("x_Title")

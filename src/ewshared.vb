@@ -9,6 +9,13 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
     Public Const EW_PROJECT_NAME As String = "Travel_System_Centralized"
     Public Const EW_CLIENT_VALIDATE As Boolean = True
 
+    ' File types that may be uploaded (setting UploadAllowedFileExt, a comma-separated list)
+    Public Shared ReadOnly Property EW_UPLOAD_ALLOWED_FILE_EXT() As String
+        Get
+            Return System.Configuration.ConfigurationManager.AppSettings("UploadAllowedFileExt")
+        End Get
+    End Property
+
     ' Upload folder, relative to the site root (setting UploadDestPath)
     Public Shared ReadOnly Property EW_UPLOAD_DEST_PATH() As String
         Get
@@ -16,7 +23,12 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
         End Get
     End Property
 
-    ' Table objects of the page 
+    ' Table objects of the page (Application shadows Page.Application)
+    Public Shadows Property Application As cApplication
+    Public Property ApplicationDetails As cApplicationDetails
+    Public Property ApplicationPhoto As cApplicationPhoto
+    Public Property ApplicationDetails_grid As cApplicationDetails_grid
+    Public Property ApplicationPhoto_grid As cApplicationPhoto_grid
     Public Property Users As cUsers
     Public Property WebsiteInfo As cWebsiteInfo
     Public Property CompanyBranch As cCompanyBranch
@@ -260,6 +272,37 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
         Return VirtualPathUtility.ToAbsolute(sPath)
     End Function
 
+    ' True for no file or a file of an allowed type
+    Public Shared Function ew_CheckFileType(ByVal fileName As String) As Boolean
+        If ew_Empty(fileName) Then Return True
+        Dim sExt As String = Path.GetExtension(fileName).TrimStart("."c).ToLowerInvariant()
+        Return Array.IndexOf(EW_UPLOAD_ALLOWED_FILE_EXT.ToLowerInvariant().Split(","c), sExt) >= 0
+    End Function
+
+    ' A file name in the folder that no file has yet: name.ext, else name(1).ext, name(2).ext, ...
+    Public Shared Function ew_UploadFileNameEx(ByVal folder As String, ByVal fileName As String) As String
+        Dim sName As String = Path.GetFileNameWithoutExtension(fileName), sExt As String = Path.GetExtension(fileName)
+        Dim sNewName As String = fileName
+        Dim i As Integer = 0
+        While File.Exists(Path.Combine(folder, sNewName))
+            i += 1
+            sNewName = sName & "(" & i & ")" & sExt
+        End While
+        Return sNewName
+    End Function
+
+    Public Shared Sub ew_DeleteFile(ByVal filePath As String)
+        If File.Exists(filePath) Then File.Delete(filePath)
+    End Sub
+
+    Public Shared Function ew_SameText(ByVal v1 As Object, ByVal v2 As Object) As Boolean
+        Return String.Equals(Convert.ToString(v1).Trim(), Convert.ToString(v2).Trim(), StringComparison.OrdinalIgnoreCase)
+    End Function
+
+    Public Shared Function ew_CurrentDateTime() As DateTime
+        Return DateTime.Now
+    End Function
+
     ' Record key as JSON for an HTML attribute
     Public Shared Function ew_ArrayToJsonAttr(ByVal ht As Hashtable) As String
         Dim parts As New List(Of String)
@@ -332,6 +375,93 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
     End Class
 
     '
+    ' Base of the grid page objects that add detail rows inside a master's add form: the rows
+    ' are posted as x1_<field>, x2_<field>, ... with their number in key_count
+    '
+    Public MustInherit Class AspNetMakerGridPage
+        Inherits AspNetMakerPage
+        Implements IDisposable
+
+        Public Const BlankRows As Integer = 3
+        Public RowCount As Integer
+        Public RowValues As New ArrayList() ' value of the grid's field in each row
+        Protected m_Field As cField ' the field of the grid
+        Protected m_KeyField As cField ' the detail key, ApplicationID
+
+        ' Rows to show: the posted ones again after the master's add failed, the source record's
+        ' for a copy, else blank rows
+        Public Sub LoadRows()
+            If ew_Get("mastereventcancelled") = "1" Then
+                RowCount = ew_ConvertToInt(ew_Post("key_count"))
+                For i As Integer = 1 To RowCount
+                    RowValues.Add(ew_Post(PostedName(i)))
+                Next
+            ElseIf ew_Get("mode") = "copy" Then
+                Try
+                    Dim dr As SqlDataReader = Conn.GetTempDataReader("SELECT [" & m_Field.FldName & "] FROM [dbo].[" & m_TableName & "] WHERE [" & m_KeyField.FldName & "] = @Key ORDER BY [" & m_TableName & "ID]", New SqlParameter("@Key", ew_ConvertToInt(ew_Get(m_KeyField.FldName))))
+                    While dr.Read()
+                        RowValues.Add(dr(0))
+                    End While
+                Finally
+                    Conn.CloseTempDataReader()
+                End Try
+                RowCount = RowValues.Count
+            Else
+                RowCount = BlankRows
+                For i As Integer = 1 To RowCount
+                    RowValues.Add("")
+                Next
+            End If
+        End Sub
+
+        ' Form name of the value a row is shown with again
+        Protected MustOverride Function PostedName(ByVal i As Integer) As String
+
+        ' Value of the current row of the posted grid (ObjForm.Index), Nothing for a blank row
+        Protected MustOverride Function RowValue(ByVal i As Integer) As Object
+
+        ' Faults of the current row of the posted grid, added to gsFormError
+        Protected Overridable Sub ValidateRow(ByVal i As Integer)
+        End Sub
+
+        Public Sub ValidateGridForm()
+            For i As Integer = 1 To ew_ConvertToInt(ew_Post("key_count"))
+                ObjForm.Index = i
+                ValidateRow(i)
+            Next
+            ObjForm.Index = -1
+        End Sub
+
+        ' Insert the filled rows under the master key; False on the first failure
+        Public Function GridInsert() As Boolean
+            Try
+                For i As Integer = 1 To ew_ConvertToInt(ew_Post("key_count"))
+                    ObjForm.Index = i
+                    Dim value As Object = RowValue(i)
+                    If value IsNot Nothing Then
+                        Dim rs As New OrderedDictionary()
+                        rs(m_KeyField.FldName) = m_KeyField.SessionValue
+                        rs(m_Field.FldName) = value
+                        m_Table.Insert(rs)
+                    End If
+                Next
+            Catch e As SqlException
+                Dim sMsg As String = Convert.ToString(ew_Session(EW_PROJECT_NAME & "_Failure_Message"))
+                ew_AddMessage(sMsg, e.Errors(0).Message)
+                ew_Session(EW_PROJECT_NAME & "_Failure_Message") = sMsg
+                Return False
+            Finally
+                ObjForm.Index = -1
+            End Try
+            Return True
+        End Function
+
+        ' The tables and the connection belong to the master's page
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
+    End Class
+
+    '
     ' Attributes of a row, cell, link or input, written as HTML
     '
     Public Shared Function ew_AttributesToHtml(ByVal attrs As OrderedDictionary, ByVal customAttrs As String) As String
@@ -388,6 +518,14 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
             RowAttrs.Clear()
             For Each fld As cField In Fields.Values
                 fld.ResetAttrs()
+            Next
+        End Sub
+
+        ' Set the title attribute of the inputs from the language file
+        Public Sub SetupFieldTitles()
+            For Each fld As cField In Fields.Values
+                Dim sTitle As String = Language.FieldPhrase(TableVar, fld.FldName, "FldTitle", "")
+                If sTitle <> "" Then fld.EditAttrs("title") = sTitle
             Next
         End Sub
 
@@ -479,7 +617,6 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
         Public Upload As cUpload
         Public CurrentValue As Object
         Public OldValue As Object
-        Public FormValue As Object
         Public EditValue As Object
         Public ViewValue As Object
         Public HrefValue As Object = ""
@@ -539,6 +676,18 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
             m_DbValue = value
             rs(FldName) = value
         End Sub
+
+        Private m_FormValue As Object
+
+        Public Property FormValue() As Object
+            Get
+                Return m_FormValue
+            End Get
+            Set(ByVal value As Object)
+                m_FormValue = value
+                CurrentValue = value
+            End Set
+        End Property
 
         Public Property DbValue() As Object
             Get
@@ -600,17 +749,92 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
     End Class
 
     '
-    ' Upload field value
+    ' Upload field: the file posted for the field and the Keep/Remove/Replace choice (a_<field>
+    ' 1/2/3), kept in the session between posts
     '
     Public Class cUpload
         Public TblVar As String
         Public FldVar As String
-        Public DbValue As Object = DBNull.Value
+        Public Index As Integer = -1 ' row of a grid: x1_Photo in row 1
+        Public DbValue As Object = DBNull.Value ' stored file name
+        Public Action As String = ""
+        Public Value As Object = DBNull.Value ' content of the posted file
+        Public FileName As String = ""
+        Public FileSize As Integer = 0
+        Public Message As String = ""
 
         Public Sub New(ByVal tblVar As String, ByVal fldVar As String)
             Me.TblVar = tblVar
             Me.FldVar = fldVar
         End Sub
+
+        Private ReadOnly Property SessionKey() As String
+            Get
+                Return EW_PROJECT_NAME & "_" & TblVar & "_" & FldVar & "_" & Index & "_Upload"
+            End Get
+        End Property
+
+        ' Keep/Remove/Replace choice of the form
+        Public Sub SetForm(ByVal form As cFormObj)
+            Action = form.GetValue("a_" & FldVar)
+        End Sub
+
+        ' Take the file posted for the field, if any
+        Public Function UploadFile() As Boolean
+            Value = DBNull.Value
+            FileName = ""
+            FileSize = 0
+            Dim file As HttpPostedFile = HttpContext.Current.Request.Files("x" & If(Index > 0, CStr(Index), "") & "_" & FldVar)
+            If file Is Nothing OrElse file.FileName = "" Then Return True
+            Try
+                Using ms As New MemoryStream()
+                    file.InputStream.Position = 0 ' from the start, also when read before
+                    file.InputStream.CopyTo(ms)
+                    Value = ms.ToArray()
+                End Using
+                FileName = Path.GetFileName(file.FileName)
+                FileSize = file.ContentLength
+                Return True
+            Catch e As Exception
+                Message = e.Message
+                Return False
+            End Try
+        End Function
+
+        Public Sub SaveToSession()
+            ew_Session(SessionKey) = New Object() {Action, Value, FileName, FileSize, DbValue}
+        End Sub
+
+        Public Sub RestoreFromSession()
+            Dim ar() As Object = TryCast(ew_Session(SessionKey), Object())
+            If ar Is Nothing Then Return
+            Action = CStr(ar(0))
+            Value = ar(1)
+            FileName = CStr(ar(2))
+            FileSize = CInt(ar(3))
+        End Sub
+
+        ' Stored file name as last kept in the session, none when nothing is kept
+        Public Sub RestoreDbFromSession()
+            Dim ar() As Object = TryCast(ew_Session(SessionKey), Object())
+            DbValue = If(ar Is Nothing, DBNull.Value, ar(4))
+        End Sub
+
+        Public Sub RemoveFromSession()
+            HttpContext.Current.Session.Remove(SessionKey)
+        End Sub
+
+        ' Write the posted file into the upload folder; an existing file is only overwritten when
+        ' asked to
+        Public Function SaveToFile(ByVal uploadPath As String, ByVal newFileName As Object, ByVal overwrite As Boolean) As Boolean
+            If IsDBNull(Value) Then Return False
+            Dim sFolder As String = ew_UploadPathEx(True, uploadPath)
+            Dim sFile As String = Path.Combine(sFolder, Convert.ToString(newFileName))
+            If Not overwrite AndAlso File.Exists(sFile) Then Return False
+            Directory.CreateDirectory(sFolder)
+            File.WriteAllBytes(sFile, CType(Value, Byte()))
+            Return True
+        End Function
     End Class
 
     '
@@ -909,12 +1133,18 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
     Public Class cFormObj
         Public Index As Integer = -1
 
+        ' Name of a field in the current row: x_Title is x1_Title in row 1 of a grid
+        Private Function IndexedName(ByVal name As String) As String
+            If Index <= 0 Then Return name
+            Return name.Substring(0, 1) & Index & name.Substring(1)
+        End Function
+
         Public Function GetValue(ByVal name As String) As String
-            Return ew_Post(name)
+            Return ew_Post(IndexedName(name))
         End Function
 
         Public Function HasValue(ByVal name As String) As Boolean
-            Return HttpContext.Current.Request.Form(name) IsNot Nothing
+            Return HttpContext.Current.Request.Form(IndexedName(name)) IsNot Nothing
         End Function
     End Class
 

@@ -4,6 +4,7 @@
 Public Module Site
     Public ReadOnly BaseUrl As String = Environment.GetEnvironmentVariable("SITE_URL") & "/Admin/"
     Public ReadOnly DbFile As String = Environment.GetEnvironmentVariable("DB_FILE")
+    Public ReadOnly UploadFolder As String = IO.Path.Combine(Environment.GetEnvironmentVariable("SITE_DIR"), "upload")
 
     ' A browser-like client: cookies kept, redirects left to the test
     Public Function NewClient(Optional ByVal cookies As CookieContainer = Nothing) As HttpClient
@@ -25,6 +26,19 @@ Public Module Site
             pairs.Add(New KeyValuePair(Of String, String)(fields(i), fields(i + 1)))
         Next
         Return client.PostAsync(url, New FormUrlEncodedContent(pairs)).Result
+    End Function
+
+    ' A multipart post as a form with enctype="multipart/form-data" sends it: name/value pairs,
+    ' then files as name, file name, content
+    Public Function PostMultipart(ByVal client As HttpClient, ByVal url As String, ByVal fields() As String, ParamArray files() As Object) As HttpResponseMessage
+        Dim content As New MultipartFormDataContent()
+        For i As Integer = 0 To fields.Length - 1 Step 2
+            content.Add(New StringContent(fields(i + 1)), fields(i))
+        Next
+        For i As Integer = 0 To files.Length - 1 Step 3
+            content.Add(New ByteArrayContent(CType(files(i + 2), Byte())), CStr(files(i)), CStr(files(i + 1)))
+        Next
+        Return client.PostAsync(url, content).Result
     End Function
 
     Public Function SignIn(ByVal client As HttpClient, Optional ByVal password As String = "travel", Optional ByVal remember As Boolean = False) As HttpResponseMessage

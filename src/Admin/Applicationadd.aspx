@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" MasterPageFile="masterpage.master" Inherits="Applicationadd" CodeFile="Applicationadd.aspx.vb" ClassName="Applicationadd" CodePage="65001" %>
+<%@ Page Language="vb" AutoEventWireup="false" MasterPageFile="masterpage.master" Inherits="Applicationadd" CodeBehind="Applicationadd.aspx.vb" ClassName="Applicationadd" CodePage="65001" %>
 
 <asp:Content ID="Content" ContentPlaceHolderID="Content" runat="Server">
 	<script type="text/javascript">
