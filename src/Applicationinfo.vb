@@ -61,15 +61,6 @@ Public Class cApplication
         Date_Edit = NewField("Date_Edit")
     End Sub
 
-    ' SQL of the table with the current filter
-    Public ReadOnly Property SQL() As String
-        Get
-            Dim sSql As String = "SELECT * FROM [dbo].[Application]"
-            If CurrentFilter <> "" Then sSql &= " WHERE " & CurrentFilter
-            Return sSql
-        End Get
-    End Property
-
     ' Record key filter; the key is an integer
     Public ReadOnly Property KeyFilter() As String
         Get

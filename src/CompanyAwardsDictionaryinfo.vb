@@ -17,15 +17,6 @@ Public Class cCompanyAwardsDictionary
         Title = NewField("Title")
     End Sub
 
-    ' SQL of the table with the current filter
-    Public ReadOnly Property SQL() As String
-        Get
-            Dim sSql As String = "SELECT * FROM [dbo].[CompanyAwardsDictionary]"
-            If CurrentFilter <> "" Then sSql &= " WHERE " & CurrentFilter
-            Return sSql
-        End Get
-    End Property
-
     ' Record key filter, with the key as parameter @CompanyAwardsDictionaryID
     Public ReadOnly Property KeyFilter() As String
         Get

@@ -23,12 +23,10 @@ Public Class cCompanyBranch
         Sort = NewField("Sort")
     End Sub
 
-    ' SQL of the table with the current filter
-    Public ReadOnly Property SQL() As String
+    ' SQL of the table with the current filter, in key order
+    Public Overrides ReadOnly Property SQL() As String
         Get
-            Dim sSql As String = "SELECT * FROM [dbo].[CompanyBranch]"
-            If CurrentFilter <> "" Then sSql &= " WHERE " & CurrentFilter
-            Return sSql & " ORDER BY [CompanyBranchID]"
+            Return MyBase.SQL & " ORDER BY [CompanyBranchID]"
         End Get
     End Property
 

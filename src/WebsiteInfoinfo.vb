@@ -50,15 +50,6 @@ Public Class cWebsiteInfo
         Date_Edit = NewField("Date_Edit")
     End Sub
 
-    ' SQL of the table with the current filter
-    Public ReadOnly Property SQL() As String
-        Get
-            Dim sSql As String = "SELECT * FROM [dbo].[WebsiteInfo]"
-            If CurrentFilter <> "" Then sSql &= " WHERE " & CurrentFilter
-            Return sSql
-        End Get
-    End Property
-
     ' Record key filter; the key is an integer
     Public ReadOnly Property KeyFilter() As String
         Get

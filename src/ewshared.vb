@@ -495,6 +495,15 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
             TableName = tblName
         End Sub
 
+        ' SQL of the table with the current filter
+        Public Overridable ReadOnly Property SQL() As String
+            Get
+                Dim sSql As String = "SELECT * FROM [dbo].[" & TableName & "]"
+                If CurrentFilter <> "" Then sSql &= " WHERE " & CurrentFilter
+                Return sSql
+            End Get
+        End Property
+
         ' Add a field to the table
         Protected Function NewField(ByVal fldName As String) As cField
             Dim fld As New cField(TableVar, fldName)
