@@ -355,18 +355,6 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
             End Get
         End Property
 
-        Public ReadOnly Property PageID() As String
-            Get
-                Return m_PageID
-            End Get
-        End Property
-
-        Public ReadOnly Property PageObjName() As String
-            Get
-                Return m_PageObjName
-            End Get
-        End Property
-
         Public ReadOnly Property TableName() As String
             Get
                 Return m_TableName
@@ -897,13 +885,18 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
             Return row
         End Function
 
-        ' Command on the main connection, in the current transaction
-        Private Function NewCommand(ByVal sql As String, ByVal params() As SqlParameter) As SqlCommand
+        ' The main connection, opened on first use
+        Private Function MainConnection() As SqlConnection
             If m_Conn Is Nothing Then
                 m_Conn = New SqlConnection(ConnectionString)
                 m_Conn.Open()
             End If
-            Dim cmd As New SqlCommand(sql, m_Conn, m_Trans)
+            Return m_Conn
+        End Function
+
+        ' Command on the main connection, in the current transaction
+        Private Function NewCommand(ByVal sql As String, ByVal params() As SqlParameter) As SqlCommand
+            Dim cmd As New SqlCommand(sql, MainConnection(), m_Trans)
             cmd.Parameters.AddRange(params)
             Return cmd
         End Function
@@ -923,8 +916,7 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
         End Function
 
         Public Sub BeginTrans()
-            NewCommand("", New SqlParameter() {}).Dispose()
-            m_Trans = m_Conn.BeginTransaction()
+            m_Trans = MainConnection().BeginTransaction()
         End Sub
 
         Public Sub CommitTrans()
@@ -1067,13 +1059,6 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
             Dim ck As HttpCookie = HttpContext.Current.Request.Cookies(COOKIE)
             If ck Is Nothing Then Return
             If ew_NotEmpty(ck("UserName")) AndAlso ew_NotEmpty(ck("Checksum")) Then ValidateUser(ck("UserName"), ck("Checksum"), True)
-        End Sub
-
-        Public Sub Logout()
-            ew_Session(STATUS) = ""
-            ew_Session(STATUS & "_UserName") = ""
-            ew_Session(STATUS & "_UserID") = Nothing
-            WriteAutoLoginCookie(False)
         End Sub
 
         ' URL to return to after signing in
