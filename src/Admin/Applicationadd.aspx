@@ -2,7 +2,6 @@
 
 <asp:Content ID="Content" ContentPlaceHolderID="Content" runat="Server">
 	<script type="text/javascript">
-	<!--
 	
 	// Create page object
 	var Application_add = new ew_Page("Application_add");
@@ -64,7 +63,6 @@
 	<% If EW_CLIENT_VALIDATE Then %>
 Application_add.ValidateRequired = true; // uses JavaScript validation
 <% End If %>
-	//-->
 	</script>
 <p class="ewTitle"><%= Language.Phrase("Add") %>&nbsp;<%= Language.Phrase("TblTypeTABLE") %><%= Application.TableCaption%></p>
 <p class="aspnetmaker"><a href="<%= Application.ReturnUrl %>"><%= Language.Phrase("GoBack") %></a></p>
@@ -98,13 +96,11 @@ Application_add.ValidateRequired = true; // uses JavaScript validation
 		<td<%= Application.Description.CellAttributes %>><span id="el_Description">
 <textarea name="x_Description" id="x_Description" cols="35" rows="4"<%= Application.Description.EditAttributes %>><%= Application.Description.EditValue %></textarea>
 <script type="text/javascript">
-<!--
 <% If Not Application.Description.ReadOnly Then %>
 ew_CreateEditor("fApplicationadd", "x_Description", 35, 4, false);
 <% Else %>
 new ew_ReadOnlyTextArea('x_Description', 35*_width_multiplier, 4*_height_multiplier);
 <% End If%>
--->
 </script>
 </span><%= Application.Description.CustomMsg %></td>
 	</tr>
@@ -115,13 +111,11 @@ new ew_ReadOnlyTextArea('x_Description', 35*_width_multiplier, 4*_height_multipl
 		<td<%= Application.Description_EN.CellAttributes %>><span id="el_Description_EN">
 <textarea name="x_Description_EN" id="x_Description_EN" cols="35" rows="4"<%= Application.Description_EN.EditAttributes %>><%= Application.Description_EN.EditValue %></textarea>
 <script type="text/javascript">
-<!--
 <% If Not Application.Description_EN.ReadOnly Then %>
 ew_CreateEditor("fApplicationadd", "x_Description_EN", 35, 4, false);
 <% Else %>
 new ew_ReadOnlyTextArea('x_Description_EN', 35*_width_multiplier, 4*_height_multiplier);
 <% End If%>
--->
 </script>
 </span><%= Application.Description_EN.CustomMsg %></td>
 	</tr>
