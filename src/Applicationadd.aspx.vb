@@ -1351,16 +1351,16 @@ Partial Public Class Applicationadd
                 End If
 
                 ' Field Show_About
-                Application.Show_About.SetDbValue(RsNew, If((Application.Show_About.CurrentValue <> "" AndAlso Not IsDBNull(Application.Show_About.CurrentValue)), True, False), System.DBNull.Value, False)
+                Application.Show_About.SetDbValue(RsNew, ew_ConvertToBool(Application.Show_About.CurrentValue), System.DBNull.Value, False)
 
                 ' Field Show_Terms
-                Application.Show_Terms.SetDbValue(RsNew, If((Application.Show_Terms.CurrentValue <> "" AndAlso Not IsDBNull(Application.Show_Terms.CurrentValue)), True, False), System.DBNull.Value, False)
+                Application.Show_Terms.SetDbValue(RsNew, ew_ConvertToBool(Application.Show_Terms.CurrentValue), System.DBNull.Value, False)
 
                 ' Field Show_FAQ
-                Application.Show_FAQ.SetDbValue(RsNew, If((Application.Show_FAQ.CurrentValue <> "" AndAlso Not IsDBNull(Application.Show_FAQ.CurrentValue)), True, False), System.DBNull.Value, False)
+                Application.Show_FAQ.SetDbValue(RsNew, ew_ConvertToBool(Application.Show_FAQ.CurrentValue), System.DBNull.Value, False)
 
                 ' Field Show_The_Travel_System_Website
-                Application.Show_The_Travel_System_Website.SetDbValue(RsNew, If((Application.Show_The_Travel_System_Website.CurrentValue <> "" AndAlso Not IsDBNull(Application.Show_The_Travel_System_Website.CurrentValue)), True, False), System.DBNull.Value, False)
+                Application.Show_The_Travel_System_Website.SetDbValue(RsNew, ew_ConvertToBool(Application.Show_The_Travel_System_Website.CurrentValue), System.DBNull.Value, False)
 
                 ' Field URLTitleAR
                 Application.URLTitleAR.SetDbValue(RsNew, Application.URLTitleAR.CurrentValue, System.DBNull.Value, False)
@@ -1418,9 +1418,8 @@ Partial Public Class Applicationadd
                         Application.Logo.Upload.SaveToFile(Application.Logo.UploadPath, RsNew("Logo"), False)
                     End If
                 End If
-                ' This runs before Application.Insert, so the previous logo file is deleted before
-                ' the insert outcome is known.
-                If (Application.Logo.Upload.Action = "2" OrElse Application.Logo.Upload.Action = "3") Then ' Update/Remove
+                ' A copy's stored logo file belongs to its source record, so it is never deleted.
+                If Not CopyRecord AndAlso (Application.Logo.Upload.Action = "2" OrElse Application.Logo.Upload.Action = "3") Then ' Update/Remove
                     If ew_NotEmpty(Application.Logo.Upload.DbValue) Then
                         ew_DeleteFile(ew_UploadPathEx(True, Application.Logo.UploadPath) & Application.Logo.Upload.DbValue)
                     End If

@@ -31,7 +31,7 @@ Public Class ApplicationAddTests
         Assert.Contains("<input type=""file"" name=""x_Logo""", blank)
         Assert.DoesNotContain("<%", blank)
         Assert.Contains(""" - Application Name"");", blank)
-        Dim response As HttpResponseMessage = PostMultipart(client, "Applicationadd.aspx", Form("Added app"), "x_Logo", "added.png", Png)
+        Dim response As HttpResponseMessage = PostMultipart(client, "Applicationadd.aspx", Form("Added app", "x_Show_Terms", "0"), "x_Logo", "added.png", Png)
         Assert.Equal("/Admin/Applicationlist.aspx", Target(response))
         Assert.Equal("1|0|0|0|1", CStr(Db("SELECT Show_About || '|' || Show_Terms || '|' || Show_FAQ || '|' || Show_The_Travel_System_Website || '|' || UserID_Add FROM Application WHERE ApplicationName = 'Added app'")))
         Dim added As DateTime = DateTime.Parse(CStr(Db("SELECT Date_Add FROM Application WHERE ApplicationName = 'Added app'")))
