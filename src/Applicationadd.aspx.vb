@@ -1,7 +1,6 @@
 Imports System.Data.SqlClient
 Imports System.IO
 Imports System.Collections.Specialized
-Imports SysConn = System.Web.HttpContext
 
 Partial Public Class Applicationadd
     Inherits AspNetMaker9_Travel_System_Centralized
@@ -369,10 +368,10 @@ Partial Public Class Applicationadd
 
             ' Go to URL if specified
             If ew_NotEmpty(sRedirectUrl) Then
-                SysConn.Current.Response.Clear()
+                HttpContext.Current.Response.Clear()
                 ' Response.Redirect(url) ends the response by raising a ThreadAbortException, so
                 ' code after any Page_Terminate call that has a URL does not run.
-                SysConn.Current.Response.Redirect(sRedirectUrl)
+                HttpContext.Current.Response.Redirect(sRedirectUrl)
             End If
 
         End Sub
@@ -486,21 +485,21 @@ Partial Public Class Applicationadd
         ' Get upload files
         '
         Sub GetUploadFiles()
-            Dim bIsApi As Boolean
+            Dim bConfirm As Boolean
 
             ' Get upload data
             Dim index As Integer = ObjForm.Index
             ' a_confirm is always read from form index 0, and the current index is restored
             ' afterwards so the upload binds to the right row.
             ObjForm.Index = 0
-            bIsApi = ew_NotEmpty(ObjForm.GetValue("a_confirm"))
+            bConfirm = ew_NotEmpty(ObjForm.GetValue("a_confirm"))
             ObjForm.Index = index
 
             Application.Logo.Upload.Index = ObjForm.Index
             Application.Logo.Upload.RestoreDbFromSession()
             ' In the confirm step the file is taken from the session saved on the previous post,
             ' and the form is not read again.
-            If bIsApi Then
+            If bConfirm Then
                 Application.Logo.Upload.RestoreFromSession()
             Else
                 Application.Logo.Upload.SetForm(ObjForm)
