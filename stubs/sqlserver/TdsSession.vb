@@ -15,7 +15,7 @@ Class TdsSession
     Private Const DONE_MORE = 1, DONE_ERROR = 2, DONE_COUNT = &H10, DONE_ATTN = &H20
     Private Const TOK_DONE As Byte = &HFD, TOK_DONEPROC As Byte = &HFE, TOK_DONEINPROC As Byte = &HFF
 
-    Private Enum K
+    Private Enum ColumnKind
         Int
         Big
         Bit
@@ -351,35 +351,35 @@ Class TdsSession
             r.GetValues(vals)
             rows.Add(vals)
         End While
-        Dim kinds(n - 1) As K, scales(n - 1) As Integer, plp(n - 1) As Boolean
+        Dim kinds(n - 1) As ColumnKind, scales(n - 1) As Integer, plp(n - 1) As Boolean
         W.Write(CByte(&H81)) : W.Write(CUShort(n))
         For i = 0 To n - 1
             Dim d = decl(i), col = i
             Dim present = rows.Select(Function(row) row(col)).Where(Function(v) Not IsDBNull(v)).ToList()
             If d.Contains("int") Then
-                kinds(i) = If(d.StartsWith("big") OrElse present.Any(Function(v) TypeOf v Is Long AndAlso (v > Integer.MaxValue OrElse v < Integer.MinValue)), K.Big, K.Int)
+                kinds(i) = If(d.StartsWith("big") OrElse present.Any(Function(v) TypeOf v Is Long AndAlso (v > Integer.MaxValue OrElse v < Integer.MinValue)), ColumnKind.Big, ColumnKind.Int)
             ElseIf d.Contains("bit") OrElse d.Contains("bool") Then
-                kinds(i) = K.Bit
+                kinds(i) = ColumnKind.Bit
             ElseIf d.Contains("float") OrElse d.Contains("real") OrElse d.Contains("double") Then
-                kinds(i) = K.Flt
+                kinds(i) = ColumnKind.Flt
             ElseIf d.Contains("dec") OrElse d.Contains("numeric") OrElse d.Contains("money") Then
-                kinds(i) = K.Dec
+                kinds(i) = ColumnKind.Dec
                 scales(i) = present.Select(Function(v) (Decimal.GetBits(Convert.ToDecimal(v, CultureInfo.InvariantCulture))(3) >> 16) And &HFF).DefaultIfEmpty(0).Max()
             ElseIf d.Contains("date") Then
-                kinds(i) = K.Dtm
+                kinds(i) = ColumnKind.Dtm
             Else
-                kinds(i) = K.Str
+                kinds(i) = ColumnKind.Str
                 plp(i) = present.Any(Function(v) Convert.ToString(v, CultureInfo.InvariantCulture).Length > 4000)
             End If
             W.Write(0) : W.Write(CUShort(1)) ' user type, flags: nullable
             Select Case kinds(i)
-                Case K.Int : W.Write(New Byte() {&H26, 4})
-                Case K.Big : W.Write(New Byte() {&H26, 8})
-                Case K.Bit : W.Write(New Byte() {&H68, 1})
-                Case K.Flt : W.Write(New Byte() {&H6D, 8})
-                Case K.Dec : W.Write(New Byte() {&H6A, 17, 38, scales(i)})
-                Case K.Dtm : W.Write(New Byte() {&H6F, 8})
-                Case K.Str : W.Write(CByte(&HE7)) : W.Write(CUShort(If(plp(i), &HFFFF, 8000))) : W.Write(Collation)
+                Case ColumnKind.Int : W.Write(New Byte() {&H26, 4})
+                Case ColumnKind.Big : W.Write(New Byte() {&H26, 8})
+                Case ColumnKind.Bit : W.Write(New Byte() {&H68, 1})
+                Case ColumnKind.Flt : W.Write(New Byte() {&H6D, 8})
+                Case ColumnKind.Dec : W.Write(New Byte() {&H6A, 17, 38, scales(i)})
+                Case ColumnKind.Dtm : W.Write(New Byte() {&H6F, 8})
+                Case ColumnKind.Str : W.Write(CByte(&HE7)) : W.Write(CUShort(If(plp(i), &HFFFF, 8000))) : W.Write(Collation)
             End Select
             W.Write(BVarChar(r.GetName(i)))
         Next
@@ -392,9 +392,9 @@ Class TdsSession
         Done(doneTok, DONE_MORE Or DONE_COUNT, &HC1, rows.Count)
     End Sub
 
-    Private Sub WriteValue(kind As K, scale As Integer, plp As Boolean, v As Object)
+    Private Sub WriteValue(kind As ColumnKind, scale As Integer, plp As Boolean, v As Object)
         If IsDBNull(v) Then
-            If kind <> K.Str Then
+            If kind <> ColumnKind.Str Then
                 W.Write(CByte(0))
             ElseIf plp Then
                 W.Write(UInt64.MaxValue)
@@ -405,16 +405,16 @@ Class TdsSession
         End If
         Dim inv = CultureInfo.InvariantCulture
         Select Case kind
-            Case K.Int : W.Write(CByte(4)) : W.Write(Convert.ToInt32(v, inv))
-            Case K.Big : W.Write(CByte(8)) : W.Write(Convert.ToInt64(v, inv))
-            Case K.Bit : W.Write(CByte(1)) : W.Write(CByte(If(Convert.ToInt64(v, inv) <> 0, 1, 0)))
-            Case K.Flt : W.Write(CByte(8)) : W.Write(Convert.ToDouble(v, inv))
-            Case K.Dec
+            Case ColumnKind.Int : W.Write(CByte(4)) : W.Write(Convert.ToInt32(v, inv))
+            Case ColumnKind.Big : W.Write(CByte(8)) : W.Write(Convert.ToInt64(v, inv))
+            Case ColumnKind.Bit : W.Write(CByte(1)) : W.Write(CByte(If(Convert.ToInt64(v, inv) <> 0, 1, 0)))
+            Case ColumnKind.Flt : W.Write(CByte(8)) : W.Write(Convert.ToDouble(v, inv))
+            Case ColumnKind.Dec
                 Dim d = Convert.ToDecimal(v, inv), scaled = Decimal.Truncate(Math.Abs(d) * CDec(Math.Pow(10, scale)))
                 Dim bits = Decimal.GetBits(scaled)
                 W.Write(CByte(17)) : W.Write(CByte(If(d < 0, 0, 1)))
                 W.Write(bits(0)) : W.Write(bits(1)) : W.Write(bits(2)) : W.Write(0)
-            Case K.Dtm
+            Case ColumnKind.Dtm
                 Dim t = If(TypeOf v Is String, DateTime.Parse(CStr(v), inv), Convert.ToDateTime(v, inv))
                 W.Write(CByte(8)) : W.Write((t.Date - Epoch).Days)
                 W.Write(CUInt(Math.Min(25919999, Math.Round(t.TimeOfDay.Ticks * 300.0 / TimeSpan.TicksPerSecond))))
